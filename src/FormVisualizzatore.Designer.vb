@@ -17,7 +17,7 @@ Partial Class FormVisualizzatore
             End If
         End If
         MyBase.Dispose(disposing)
-        End
+        If disposing Then End
     End Sub
 
     Private components As System.ComponentModel.IContainer

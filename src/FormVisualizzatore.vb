@@ -16,7 +16,11 @@ Public Class FormVisualizzatore
     Dim NumSetFocus As Integer
 
     Private Sub SetImage(ByVal NomeFile As String)
-
+        ' The file's bytes go, as a one-row table, to the report's Image table, which feeds the picture.
+        Dim Immagine As New DataTable
+        Immagine.Columns.Add("Image", GetType(Byte()))
+        Immagine.Rows.Add(GetImageData(NomeFile))
+        Me.CustomerReport.Database.Tables("Image").SetDataSource(Immagine)
     End Sub
 
     Private Function GetImageData(ByVal fileName As String) As Byte()
@@ -484,8 +488,9 @@ Module StartupModule
                 Else
                     frm.WindowState = FormWindowState.Minimized
                     frm.ShowInTaskbar = False
-                    ' ShowDialog keeps the hidden preload window alive until the process ends.
-                    frm.ShowDialog()
+                    ' Show keeps the hidden preload window alive until the process ends: a ShowDialog
+                    ' returns once TimerKill hides the window, and the process ends with it under Mono.
+                    frm.Show()
                 End If
             End If
 
