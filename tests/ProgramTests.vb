@@ -17,10 +17,10 @@ Public Class ProgramTests
     <Fact>
     Public Sub PrintOnePageAtTimeSendsEachPageTheCopiesCountBeforeTheNext()
         Ini = "[PrintOptions:HP1]" & vbLf & "PaperSource=2" & vbLf & "PrintOnePageAtTime=1" & vbLf
-        Dim jobs = Me.Jobs(Run(Unlock, Report(2), Values(Standard), "dati.mdb", "NULL", "hp1", "2"))
+        Dim output = Run(Unlock, Report(2), Values(Standard), "dati.mdb", "NULL", "hp1", "2")
         Dim page1 = "PRINT printer=hp1 papersource=2 margins=0,0,0,0 copies=1 pages=1-1"
         Dim page2 = page1.Replace("1-1", "2-2")
-        Assert.Equal({page1, page1, page2, page2}, jobs)
+        Assert.Equal({page1, page1, page2, page2}, Jobs(output))
     End Sub
 
     <Fact>
@@ -49,15 +49,16 @@ Public Class ProgramTests
         Ini = "[Delay Semaforo ms Before]" & vbLf & "Value=100" & vbLf
         Dim semaphore = ProgramFolder & "ShowReport90.sem"
         IO.File.WriteAllText(semaphore, "")
+        Dim waited = Stopwatch.StartNew()
         Using program = Start(Unlock, Report(), Values(Standard), "dati.mdb", "NULL", "NULL")
-            Dim until = Date.Now.AddSeconds(30)
-            While IO.File.Exists(semaphore) And Date.Now < until
+            While IO.File.Exists(semaphore) And waited.ElapsedMilliseconds < 30000
                 Threading.Thread.Sleep(100)
             End While
             Dim running = Not program.HasExited
             program.Kill()
             Assert.True(running)
         End Using
+        Assert.InRange(waited.ElapsedMilliseconds, 3400, 30000)
         Assert.False(IO.File.Exists(semaphore))
         Assert.Contains("[Delay Semaforo ms Before]" & vbLf & "Value=1400", Ini)
         Assert.Contains("[Delay Semaforo ms Later]" & vbLf & "Value=2000", Ini)

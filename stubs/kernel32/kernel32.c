@@ -80,9 +80,9 @@ int GetPrivateProfileStringA(const char *sec, const char *key, const char *def, 
         n = t + e - v;
         trim(&v, &n);
     }
-    if (size <= 0) n = 0;
-    else if (n > (size_t)size - 1) n = size - 1;
-    if (size > 0) memcpy(out, v, n), out[n] = 0;
+    if (n >= (size_t)size) n = size - 1;
+    memcpy(out, v, n);
+    out[n] = 0;
     free(t);
     return (int)n;
 }
