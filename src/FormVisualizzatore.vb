@@ -269,7 +269,8 @@ Public Class FormVisualizzatore
 
             Next
         Catch ex
-
+            ' An XML file that can't be read fails the whole report.
+            Throw
         End Try
     End Sub
 

@@ -12,6 +12,11 @@ Public Class ProgramTests
         Assert.Equal({"PRINT printer=hp1 papersource=7 margins=0,0,0,0 copies=2 pages=0-0"}, Jobs(output))
         Assert.Contains("Titolo (720,360): Fattura n. 12", output)
         Assert.Contains("[PrintOptions:HP1]" & vbLf & "PaperSource=7" & vbLf & "PrintOnePageAtTime=0", Ini)
+        ' Field values that can't be read print nothing: the report error waits for a click.
+        Using program = Start(Unlock, Report(), IO.Path.Combine(Folder, "assente.xml"), "dati.mdb", "NULL", "hp1", "2")
+            If Not program.WaitForExit(5000) Then program.Kill()
+            Assert.Equal("", program.StandardOutput.ReadToEnd())
+        End Using
     End Sub
 
     <Fact>
