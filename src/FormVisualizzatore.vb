@@ -36,7 +36,7 @@ Public Class FormVisualizzatore
         Return returnValue
     End Function
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormVisualizzatore_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim CFG As String
 
         Dim arrCFG As Object
@@ -280,13 +280,14 @@ Public Class FormVisualizzatore
             ConfigureCrystalReports = True
 
             ' Login is applied before the XML fields are set. The viewer stays hidden until
-            ' Form_Load has applied margins and shows it.
+            ' FormVisualizzatore_Load has applied margins and shows it.
             Me.CustomerReport = New CrystalDecisions.CrystalReports.Engine.ReportDocument()
             Me.CustomerReport.Load(reportPath)
 
             If DoCRLogin(Me.CustomerReport, PathDatabase) = False Then
                 MsgBox("Operazione di Accesso ai Dati non valida.", MsgBoxStyle.Critical, "Visualizzatore Report")
-                ' Dispose ends the process here, before the function can return to Form_Load.
+                ' Dispose ends the process here, before the function can return to
+                ' FormVisualizzatore_Load.
                 Dispose()
                 Exit Function
             End If
@@ -476,7 +477,8 @@ Module StartupModule
                         End If ' Semaforo?
                     Else
                         ' Print and export runs stay minimized and off the taskbar. Show runs
-                        ' Form_Load at once, and Form_Load ends the process through Dispose.
+                        ' FormVisualizzatore_Load at once, and FormVisualizzatore_Load ends the
+                        ' process through Dispose.
                         frm.WindowState = FormWindowState.Minimized
                         frm.ShowInTaskbar = False
                         frm.Show()
