@@ -15,7 +15,7 @@ Public Class Startup
         Dim args(10) As String
         For i = 0 To My.Application.CommandLineArgs.Count - 1
             If i < 11 Then
-                args(i) = My.Application.CommandLineArgs.Item(i).ToString
+                args(i) = My.Application.CommandLineArgs.Item(i)
             End If
         Next
         Main(args)
